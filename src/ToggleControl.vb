@@ -307,7 +307,7 @@ Friend Class ToggleControl
   Public Property Values() As String()
     Get
       If _Values.Length = 0 Then
-        Return DirectCast(Nothing, System.String())
+        Return Nothing
       Else
         Return _Values
       End If
